@@ -3,6 +3,7 @@ Imports System.Data.OleDb
 Imports AxShockwaveFlashObjects
 Imports System.IO
 Public Class frmCastalia
+  Dim Problem, Solution, code, BlockName, InputExpression As String
 
   Public Shared Sub Main()
     Application.Run(frmCastalia)
@@ -212,6 +213,9 @@ Public Class frmCastalia
       AxShockwaveFlash1.SetReturnValue("<string>" & BlockName & "///" & code & "</string>")
 
     ElseIf FunctionName = "PuzzleBox" Then
+      For Each dr As DataRow In DataSettable.Tables(2).Rows
+        InputExp = InputExp & dr(0).ToString
+      Next
       getPuzzleBox(InputExp)
       ShowProblems()
 
