@@ -34,10 +34,14 @@ Public Class frmCastalia
     conn.Open()
     cmd = New OleDb.OleDbCommand("select * from tblProblems", conn)
     Dim cmdReader As OleDbDataReader = cmd.ExecuteReader()
+    Dim row As Integer = 0
     While cmdReader.Read()
 
-      Problem = cmdReader.Item(1)
-      Solution = cmdReader.Item(2)
+      If row = index Then
+        Problem = cmdReader.Item(1)
+        Solution = cmdReader.Item(2)
+      End If
+      row += 1
     End While
     cmdReader.Close()
     conn.Close()
@@ -217,7 +221,7 @@ Public Class frmCastalia
         InputExp = InputExp & dr(0).ToString
       Next
       getPuzzleBox(InputExp)
-      ShowProblems()
+      AxShockwaveFlash1.SetReturnValue(ShowProblems())
 
     End If
 
@@ -238,7 +242,7 @@ Public Class frmCastalia
         InputExp = InputExp & dr(0).ToString
       Next
       getPuzzleBox(InputExp)
-      ShowProblems()
+      AxShockwaveFlash2.SetReturnValue(ShowProblems())
     End If
   End Sub
 

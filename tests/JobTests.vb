@@ -58,7 +58,7 @@ Public Class JobTests
 
   <Fact>
   Public Sub QuestionFlashReturnsAProblem()
-    Assert.Equal("<string>Multiply 6 by 7.</string>", Send("AxShockwaveFlash1", "QuestionFlash"))
+    Assert.Equal("<string>Add 2 and 3.</string>", Send("AxShockwaveFlash1", "QuestionFlash"))
   End Sub
 
   <Fact>
@@ -86,10 +86,11 @@ Public Class JobTests
   <Theory>
   <InlineData("AxShockwaveFlash1")>
   <InlineData("AxShockwaveFlash2")>
-  Public Sub ShowProblemsListsALockedProblemOnlyOnceAPuzzleBoxUnlocksIt(ByVal flashName As String)
+  Public Sub APuzzleBoxUnlocksALockedProblemAndReturnsTheList(ByVal flashName As String)
     Dim unlocked = "[problem]1[/]Add 2 and 3.[/]5[problem]2[/]Take the first element of the list (a b c).[/]'a"
     Assert.Equal("<string>" & unlocked & "</string>", Send("AxShockwaveFlash1", "ShowProblems"))
-    Send(flashName, "PuzzleBox", "3", "")
-    Assert.Equal("<string>" & unlocked & "[problem]3[/]Multiply 6 by 7.[/]42</string>", Send("AxShockwaveFlash1", "ShowProblems"))
+    Dim listed = "<string>" & unlocked & "[problem]3[/]Multiply 6 by 7.[/]42</string>"
+    Assert.Equal(listed, Send(flashName, "PuzzleBox", "3", ""))
+    Assert.Equal(listed, Send("AxShockwaveFlash1", "ShowProblems"))
   End Sub
 End Class
