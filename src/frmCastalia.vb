@@ -176,20 +176,14 @@ Public Class frmCastalia
       result = LSharp.Runtime.EvalString(InputExp)
       AxShockwaveFlash1.SetReturnValue("<string>" & LSharp.Printer.WriteToString(result) & "</string>")
     ElseIf FunctionName = "QuestionFlash" Then
-      Dim k As String
-      k = getProblem(0)
-      AxShockwaveFlash1.SetReturnValue(k)
+      AxShockwaveFlash1.SetReturnValue(getProblem(0))
     ElseIf FunctionName = "ShowProblems" Then
-      Dim k As String
-      k = ShowProblems()
-      AxShockwaveFlash1.SetReturnValue(k)
+      AxShockwaveFlash1.SetReturnValue(ShowProblems())
     ElseIf FunctionName = "CheckSolutionFlash" Then
       InputExp = ""
       InputExpression = DataSettable.Tables(2).Rows(0)(0).ToString
       Solution = DataSettable.Tables(2).Rows(1)(0).ToString
-      Dim k As String
-      k = CheckSolution(InputExpression, Solution)
-      AxShockwaveFlash1.SetReturnValue(k)
+      AxShockwaveFlash1.SetReturnValue(CheckSolution(InputExpression, Solution))
     ElseIf FunctionName = "StoreCode" Then
       Dim strBlock As String
       Dim strCode As String
@@ -212,8 +206,7 @@ Public Class frmCastalia
         InputExp = InputExp & dr(0).ToString
       Next
 
-      Dim k As String
-      k = getCode(InputExp)
+      getCode(InputExp)
       AxShockwaveFlash1.SetReturnValue("<string>" & BlockName & "///" & code & "</string>")
 
     ElseIf FunctionName = "PuzzleBox" Then
