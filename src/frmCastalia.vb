@@ -160,7 +160,7 @@ Public Class frmCastalia
   Private Sub AxShockwaveFlash1_FlashCall(ByVal sender As Object, ByVal e As AxShockwaveFlashObjects._IShockwaveFlashEvents_FlashCallEvent) Handles AxShockwaveFlash1.FlashCall
     Dim DataSettable As New DataSet()
     Dim result As Object
-    Dim sr As New System.IO.StringReader(e.request.ToString())
+    Dim sr As New System.IO.StringReader(e.request)
 
     DataSettable.ReadXml(sr)
 
@@ -222,7 +222,7 @@ Public Class frmCastalia
 
   Private Sub AxShockwaveFlash2_FlashCall(ByVal sender As Object, ByVal e As AxShockwaveFlashObjects._IShockwaveFlashEvents_FlashCallEvent) Handles AxShockwaveFlash2.FlashCall
     Dim DataSettable As New DataSet()
-    Dim sr As New System.IO.StringReader(e.request.ToString())
+    Dim sr As New System.IO.StringReader(e.request)
 
     DataSettable.ReadXml(sr)
     Dim InputExp As String
